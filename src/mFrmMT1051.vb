@@ -4,8 +4,8 @@ Imports System.xml.serialization
 Imports MT1051.ModMT1051_Main
 
 ''' <summary>
-''' Hidden launcher form: the designer sets it disabled with a tiny size and keeps it out of the
-''' taskbar. Load sets up the database and shared objects. Shown hands the screen definitions to
+''' Hidden launcher form: the designer gives it a tiny size and keeps it out of the taskbar. It
+''' stays enabled, as Mono does not close a disabled form. Load sets up the database and shared objects. Shown hands the screen definitions to
 ''' gFrmプリント範囲 and opens it modally; when that dialog returns, this form closes and the program
 ''' ends.
 ''' </summary>
@@ -465,7 +465,7 @@ Public Class mFrmMT1051
     ''' <summary>
     ''' Loads the screen definition from the startup folder, or writes the defaults when the file is
     ''' missing. Parsing runs inside the Try, so a record with too few fields or a non-numeric value
-    ''' is handled as a read failure: message 90 is shown and the form closes.
+    ''' is handled as a read failure: message 90 is shown and the program ends.
     ''' </summary>
     Private Sub subXml_画面定義_Read()
         Dim strSJIS As StreamReader
@@ -491,7 +491,9 @@ Public Class mFrmMT1051
                 End With
                 strSJIS.Close()
                 '//例外が発生した時の処理
-                Me.Close()
+                ' End stops the process at once, as Load's other failures do: a Close here would
+                ' run FormClosed, which releases the objects that Load and Shown still use.
+                End
             End Try
         Else
             '//XML定義データが無い時デフォルト値を設定
@@ -1442,8 +1444,8 @@ Public Class mFrmMT1051
                 Case 1  '//終了
                     ' Keeps the operator chosen in the dialog so FormClosed writes it back.
                     glngIni担当者 = .glngIni担当者
+                    ' Closing the dialog returns from ShowDialog in Shown, which closes this form.
                     .Close()
-                    Me.Close()     '//終了ボタンクリック時の処理
                 Case 5  '//印刷
                     If Not fnc実行条件チェック() Then
                         Exit Sub
