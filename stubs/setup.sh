@@ -5,10 +5,11 @@
 #  - CUPS with the cups-pdf virtual printer "PDF" as the default printer in place of the shop
 #    printer: a printed job lands as a PDF file in the printing user's ~/PDF folder.
 # Also installs Mono (runs the net48 program), Xvfb (a display where there is none) and a
-# Japanese font. Running it again is harmless: it installs, creates and loads only what is missing.
+# Japanese font, and xdotool, with which the tests answer a message box of a program they start.
+# Running it again is harmless: it installs, creates and loads only what is missing.
 set -euo pipefail
 here=$(cd "$(dirname "$0")/.." && pwd)
-pkgs="mono-complete xvfb xauth postgresql cups cups-client printer-driver-cups-pdf fonts-ipafont-gothic"
+pkgs="mono-complete xvfb xauth postgresql cups cups-client printer-driver-cups-pdf fonts-ipafont-gothic xdotool"
 missing=""
 for p in $pkgs; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
 if [ -n "$missing" ]; then
