@@ -83,10 +83,10 @@ Public Class Frmプリント範囲
             For intN As Integer = 1 To 6
                 Dim intGroup As Integer = intG, intNo As Integer = intN
                 If intG = 0 Then
-                    mchk1(intN) = New CheckBox With {.AutoSize = True}
+                    mchk1(intN) = New CheckBox With {.AutoSize = True, .Name = "chk1_" & intN}
                     mgbx(intG).Controls.Add(mchk1(intN))
                 Else
-                    mrbn(intG, intN) = New RadioButton With {.AutoSize = True}
+                    mrbn(intG, intN) = New RadioButton With {.AutoSize = True, .Name = "rbn" & intG & "_" & intN}
                     AddHandler mrbn(intG, intN).CheckedChanged, Sub() subRbn_Changed(intGroup, intNo)
                     mgbx(intG).Controls.Add(mrbn(intG, intN))
                 End If
@@ -237,34 +237,40 @@ Public Class Frmプリント範囲
     End Function
 
     '''<summary>
-    '''ボックスを離れた時: CopyFlag の写し、入力チェック、mblnERR_On の更新
+    '''ボックスを離れた時: CopyFlag の写し、表示中の全ボックスのチェック。エラーの時は最初のエラーの
+    '''ボックスを選び、その Memo1 を出す (2 つのエラーの間でフォーカスが行き来しないように)
     '''</summary>
     Private Sub subTxt_Leave(ByVal sender As Object, ByVal e As EventArgs)
         Dim intI As Integer = Math.Max(Array.IndexOf(mtxtFrom, sender), Array.IndexOf(mtxtTo, sender))
-        Dim txt As TextBox = sender
         With gudt項目Data(intI)
             If .mintCopyFlag = 1 And sender Is mtxtFrom(intI) Then
-                If fnc入力値(intI, txt) = .mlngInitFrom Then
+                If fnc入力値(intI, sender) = .mlngInitFrom Then
                     mtxtTo(intI).Text = .mlngInitTo.ToString
-                ElseIf fnc入力値(intI, txt) IsNot Nothing Then
-                    mtxtTo(intI).Text = txt.Text
+                ElseIf fnc入力値(intI, sender) IsNot Nothing Then
+                    mtxtTo(intI).Text = CType(sender, TextBox).Text
                 End If
             End If
         End With
-        mblnERR_On = False
+        Dim blnWasErr As Boolean = mblnERR_On
+        Dim txtErr As TextBox = Nothing
         For intJ As Integer = 1 To 15
-            If fnc表示中(intJ, False) AndAlso Not fnc項目チェック(intJ, mtxtFrom(intJ)) Then mblnERR_On = True
-            If fnc表示中(intJ, True) AndAlso Not fnc項目チェック(intJ, mtxtTo(intJ)) Then mblnERR_On = True
+            For Each txt As TextBox In {mtxtFrom(intJ), mtxtTo(intJ)}
+                If txtErr Is Nothing AndAlso fnc表示中(intJ, txt Is mtxtTo(intJ)) AndAlso Not fnc項目チェック(intJ, txt) Then
+                    txtErr = txt
+                    CntFP.mcntFPstrMsg = gudt項目Data(intJ).mstrMemo1.Trim
+                End If
+            Next
         Next
-        If fnc項目チェック(intI, txt) Then
-            If Not mblnERR_On Then CntFP.mcntFPstrMsg = "" : CntFP.cntsubFP_Disp(5)
-        Else
-            CntFP.mcntFPstrMsg = gudt項目Data(intI).mstrMemo1.Trim
+        mblnERR_On = txtErr IsNot Nothing
+        If mblnERR_On Then
             CntFP.cntsubFP_Disp(5)
             BeginInvoke(New MethodInvoker(Sub()
-                                              txt.Focus()
-                                              txt.SelectAll()
+                                              txtErr.Focus()
+                                              txtErr.SelectAll()
                                           End Sub))
+        ElseIf blnWasErr Then
+            CntFP.mcntFPstrMsg = ""
+            CntFP.cntsubFP_Disp(5)
         End If
     End Sub
 End Class

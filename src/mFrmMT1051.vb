@@ -418,6 +418,7 @@ Public Class mFrmMT1051
             .gudtチェックボックス項目Data(1).mblnchkNm2_Chk = True
             .gudtラジオボックス項目Data(1).mblnchkNm1_Chk = True
             .gudtラジオボックス項目Data(3).mblnchkNm1_Chk = True
+            Call subCommand_処理()
             ' Blocks until the dialog closes. All the work runs in its event handlers.
             .ShowDialog()
             Me.Close()
