@@ -51,10 +51,10 @@ Public Class Frm集計明細
         Next
     End Sub
 
-    Protected Overrides Sub OnShown(ByVal e As EventArgs)
-        MyBase.OnShown(e)
-        sub集計()
-        Close()
+    '//Shown is raised on the first show only: each ShowDialog makes the form visible
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        MyBase.OnVisibleChanged(e)
+        If Visible Then BeginInvoke(New MethodInvoker(AddressOf sub集計))
     End Sub
 
     Private Sub sub集計()
@@ -90,5 +90,6 @@ Public Class Frm集計明細
                 gudtOutTable_1.Load(rdr)
             End Using
         End Using
+        Close()
     End Sub
 End Class
