@@ -17,7 +17,7 @@ Public Class mFrmRptPrint
     Private mintRow As Integer
     Private mintPage As Integer
     '//列の左端 (1/100 inch): 得意先番号, 名称, 住所, 電話番号, 店舗, 地区, 数量/金額 (右寄せの右端), お買上日
-    Private ReadOnly mintX() As Integer = {40, 150, 360, 700, 820, 880, 1040, 1060}
+    Private ReadOnly mintX() As Integer = {30, 100, 220, 450, 550, 590, 710, 720}
 
     Public Sub New()
         Text = gstrPGMID & " " & gHeaderTitle
@@ -34,7 +34,6 @@ Public Class mFrmRptPrint
         MyBase.OnLoad(e)
         If gintPrintType = 2 And gstrPrinterNm.Trim <> "" Then mDoc.PrinterSettings.PrinterName = gstrPrinterNm.Trim
         mDoc.DocumentName = gHeaderTitle
-        mDoc.DefaultPageSettings.Landscape = True
         Select Case gintPrintType
             Case 1      '//表示
                 Dim tls As New ToolStrip With {.Dock = DockStyle.Top}
@@ -90,8 +89,8 @@ Public Class mFrmRptPrint
         Dim fnt As New Font(FontFamily.GenericSansSerif, 8)
         Dim fmtRight As New StringFormat With {.Alignment = StringAlignment.Far}
         mintPage += 1
-        g.DrawString(gHeaderTitle, fntTitle, Brushes.Black, 40, intY)
-        g.DrawString(Format(gintSTART_Date, "0000/00/00") & "   " & mintPage & " 頁", fnt, Brushes.Black, e.PageBounds.Width - 40, intY, fmtRight)
+        g.DrawString(gHeaderTitle, fntTitle, Brushes.Black, 30, intY)
+        g.DrawString(Format(gintSTART_Date, "0000/00/00") & "   " & mintPage & " 頁", fnt, Brushes.Black, e.PageBounds.Width - 30, intY, fmtRight)
         intY += 40
         '//見出し (7列目の空欄は数量／金額)
         With gudt帳票ヘッダー項目Data(1)
@@ -102,7 +101,7 @@ Public Class mFrmRptPrint
             Next
         End With
         intY += 18
-        g.DrawLine(Pens.Black, 40, intY, e.PageBounds.Width - 40, intY)
+        g.DrawLine(Pens.Black, 30, intY, e.PageBounds.Width - 30, intY)
         intY += 4
         While mintRow < gdtbMain.Rows.Count
             If intY + 36 > intBottom Then
@@ -113,7 +112,7 @@ Public Class mFrmRptPrint
             '//店舗ごと (ページの先頭でも店舗を出す)
             If CInt(dROW("TENPO")) <> intTenpo Then
                 intTenpo = CInt(dROW("TENPO"))
-                g.DrawString("店舗 " & intTenpo & "  " & gFnc店舗名称取得(intTenpo), fnt, Brushes.Black, 40, intY)
+                g.DrawString("店舗 " & intTenpo & "  " & gFnc店舗名称取得(intTenpo), fnt, Brushes.Black, 30, intY)
                 intY += 18
             End If
             Dim arrCell() As String = {dROW("KYAKU").ToString, dROW("NAME").ToString, dROW("ADDR").ToString, dROW("TEL").ToString,

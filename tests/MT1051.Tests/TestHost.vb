@@ -47,6 +47,7 @@ Public Module TestHost
         Directory.CreateDirectory(IniDir)
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "INI", "初期設定.xml"), SettingsFile, True)
         File.Delete(DefFile)
+        OnForm = Nothing
     End Sub
 
     Public Sub Customer(ByVal lngCd As Long, ByVal strNm As String, ByVal strAddr As String, ByVal intTenpo As Integer, ByVal intChiku As Integer, ByVal intUdate As Integer)
