@@ -31,14 +31,18 @@ Public Class ClsDM_Print
     End Sub
 
     Private Sub subPrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        subPrintPageImage(e, Sub(g) subDrawPage(g, e))
+    End Sub
+
+    Private Sub subDrawPage(ByVal g As Graphics, ByVal e As PrintPageEventArgs)
         Dim intPerPage As Integer = If(mintDMType = 0, 1, 12)
         Dim intCell As Integer
         For intCell = 0 To intPerPage - 1
             If mintCard >= mintKyaku_Max Then Exit For
             If mintDMType = 0 Then
-                subCard(e.Graphics, New Rectangle(40, 60, 320, 480), 12)
+                subCard(g, New Rectangle(40, 60, 320, 480), 12)
             Else
-                subCard(e.Graphics, New Rectangle(40 + (intCell Mod 2) * 390, 40 + (intCell \ 2) * 180, 370, 170), 9)
+                subCard(g, New Rectangle(40 + (intCell Mod 2) * 390, 40 + (intCell \ 2) * 180, 370, 170), 9)
             End If
             mintCard += 1
         Next

@@ -81,7 +81,10 @@ Public Class mFrmRptPrint
     End Sub
 
     Private Sub subPrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-        Dim g As Graphics = e.Graphics
+        subPrintPageImage(e, Sub(g) subDrawPage(g, e))
+    End Sub
+
+    Private Sub subDrawPage(ByVal g As Graphics, ByVal e As PrintPageEventArgs)
         Dim intBottom As Integer = e.MarginBounds.Bottom
         Dim intY As Integer = 40
         Dim intTenpo As Integer = -1
