@@ -50,14 +50,28 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub ShiftF1_ChangesOperator_SavedOnF1()
+    Public Sub FunctionKeys_CheckTheBoxBeingEdited_ShiftF1ChangesTheOperator()
         FreshData()
-        InputAnswer = "42"
+        InputAnswer = "7"
         RunProgram(Sub(dlg)
-                       dlg.CntFP.mbtnF(13).PerformClick()
-                       Assert.Equal("00042", dlg.CntHP.mcntHP_NAME(8))
+                       Dim Key = Sub(strKey As String)
+                                     Process.Start("xdotool", "key " & strKey).WaitForExit()
+                                     For intI As Integer = 1 To 20
+                                         Threading.Thread.Sleep(50)
+                                         Application.DoEvents()
+                                     Next
+                                 End Sub
+                       dlg.Activate()
+                       dlg.txt委託From.Focus()
+                       dlg.txt委託From.Text = "abc"
+                       Key("F8")
+                       Assert.True(dlg.mblnERR_On)
+                       Assert.Equal(Message(17), MessageLine(dlg))
+                       Key("shift+F1")
+                       Assert.Equal("00007", dlg.CntHP.mcntHP_NAME(8))
                    End Sub)
-        Assert.Contains("<Xml担当者>00042</Xml担当者>", File.ReadAllText(SettingsFile))
+        '//F1 saves the operator
+        Assert.Contains("<Xml担当者>00007</Xml担当者>", File.ReadAllText(SettingsFile))
     End Sub
 
     <Fact>
