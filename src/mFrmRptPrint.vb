@@ -13,7 +13,7 @@ Public Class mFrmRptPrint
     Inherits Form
 
     Private mDoc As New PrintDocument
-    Private mPreview As New PrintPreviewControl With {.Dock = DockStyle.Fill, .AutoZoom = True}
+    Private mPreview As New PrintPreviewControl With {.Dock = DockStyle.Fill, .Zoom = 1.0}
     Private mintRow As Integer
     Private mintPage As Integer
     '//列の左端 (1/100 inch): 得意先番号, 名称, 住所, 電話番号, 店舗, 地区, 数量/金額 (右寄せの右端), お買上日
