@@ -196,6 +196,11 @@ Public Class Frmプリント範囲
             sub担当者変更()
         Else
             RaiseEvent Frmプリント範囲_Out(intKey)
+            '//Back from a window that the key opened, the keys come here again
+            If Visible And ActiveControl IsNot Nothing Then
+                Activate()
+                ActiveControl.Focus()
+            End If
         End If
     End Sub
 
