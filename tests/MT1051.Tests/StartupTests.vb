@@ -9,7 +9,7 @@ Public Class StartupTests
                        strHeader = dlg.CntHP.mcntHP_NAME(4) & "/" & dlg.CntHP.mcntHP_NAME(6) & "/" & dlg.CntHP.mcntHP_NAME(8)
                    End Sub)
         Assert.Equal("1/1/00001", strHeader)
-        Assert.Equal(CInt(Format(Now.ToUniversalTime, "yyyyMMdd")), gintSTART_Date)
+        Assert.Equal(Scalar("SELECT to_char(now(), 'YYYYMMDD')"), CStr(gintSTART_Date))
         Assert.Equal(99999, gintIni処理店舗)
         Assert.True(File.Exists(DefFile))
 

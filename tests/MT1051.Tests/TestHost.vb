@@ -30,15 +30,7 @@ Public Module TestHost
     End Class
 
     Public Sub Sql(ByVal strSql As String, ByVal ParamArray arrValue() As Object)
-        Using cnn As New NpgsqlConnection(ConnStr)
-            cnn.Open()
-            Using cmd As New NpgsqlCommand(strSql, cnn)
-                For intI As Integer = 0 To arrValue.Length - 1
-                    cmd.Parameters.AddWithValue("p" & intI, arrValue(intI))
-                Next
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Scalar(strSql, arrValue)
     End Sub
 
     ''' <summary>Empty masters and sales; the shipped settings; no screen definition.</summary>
@@ -145,14 +137,20 @@ Public Module TestHost
         Application.DoEvents()
     End Sub
 
-    Public Function Message(ByVal intNo As Integer) As String
+    Public Function Scalar(ByVal strSql As String, ByVal ParamArray arrValue() As Object) As String
         Using cnn As New NpgsqlConnection(ConnStr)
             cnn.Open()
-            Using cmd As New NpgsqlCommand("SELECT msg FROM msgmf WHERE msgno = @p0", cnn)
-                cmd.Parameters.AddWithValue("p0", intNo)
+            Using cmd As New NpgsqlCommand(strSql, cnn)
+                For intI As Integer = 0 To arrValue.Length - 1
+                    cmd.Parameters.AddWithValue("p" & intI, arrValue(intI))
+                Next
                 Return CStr(cmd.ExecuteScalar())
             End Using
         End Using
+    End Function
+
+    Public Function Message(ByVal intNo As Integer) As String
+        Return Scalar("SELECT msg FROM msgmf WHERE msgno = @p0", intNo)
     End Function
 
     Public Function MessageLine(ByVal dlg As Frmプリント範囲) As String
