@@ -5,7 +5,8 @@ Imports MT1051.ModMT1051_Main
 
 ''' <summary>
 ''' Hidden launcher form: the designer gives it a tiny size and keeps it out of the taskbar. It
-''' stays enabled, as Mono does not close a disabled form. Load sets up the database and shared objects. Shown hands the screen definitions to
+''' stays enabled, as Mono does not close a disabled form. Load sets up the database and shared
+''' objects. Shown hands the screen definitions to
 ''' gFrmプリント範囲 and opens it modally; when that dialog returns, this form closes and the program
 ''' ends.
 ''' </summary>
