@@ -25,13 +25,9 @@ Public Class ClsDM_Print
             If mintDMType = 0 Then doc.DefaultPageSettings.PaperSize = New PaperSize("はがき", 394, 583)
             mobjKmf.mcnnMate = mobjcommdb.mcnnMate
             mintCard = 0
-            AddHandler doc.PrintPage, AddressOf subPrintPage
+            AddHandler doc.PrintPage, Sub(sender, e) subPrintPageImage(e, Sub(g) subDrawPage(g, e))
             doc.Print()
         End Using
-    End Sub
-
-    Private Sub subPrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-        subPrintPageImage(e, Sub(g) subDrawPage(g, e))
     End Sub
 
     Private Sub subDrawPage(ByVal g As Graphics, ByVal e As PrintPageEventArgs)

@@ -27,7 +27,7 @@ Public Class mFrmRptPrint
                                         mintRow = 0
                                         mintPage = 0
                                     End Sub
-        AddHandler mDoc.PrintPage, AddressOf subPrintPage
+        AddHandler mDoc.PrintPage, Sub(sender, e) subPrintPageImage(e, Sub(g) subDrawPage(g, e))
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
@@ -78,10 +78,6 @@ Public Class mFrmRptPrint
             Next
             pdf.Save(strFile)
         End Using
-    End Sub
-
-    Private Sub subPrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs)
-        subPrintPageImage(e, Sub(g) subDrawPage(g, e))
     End Sub
 
     Private Sub subDrawPage(ByVal g As Graphics, ByVal e As PrintPageEventArgs)
