@@ -248,11 +248,11 @@ Public Class Frmプリント範囲
     Private Sub subTxt_Leave(ByVal sender As Object, ByVal e As EventArgs)
         Dim intI As Integer = Math.Max(Array.IndexOf(mtxtFrom, sender), Array.IndexOf(mtxtTo, sender))
         With gudt項目Data(intI)
-            Dim lngFrom As Long? = fnc入力値(intI, sender)
+            Dim lngValue As Long? = fnc入力値(intI, sender)
             If .mintCopyFlag = 1 And sender Is mtxtFrom(intI) Then
-                If lngFrom = .mlngInitFrom Then
+                If lngValue = .mlngInitFrom Then
                     mtxtTo(intI).Text = .mlngInitTo.ToString
-                ElseIf lngFrom IsNot Nothing Then
+                ElseIf lngValue IsNot Nothing Then
                     mtxtTo(intI).Text = CType(sender, TextBox).Text
                 End If
             End If
