@@ -1428,7 +1428,7 @@ Public Class mFrmMT1051
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
-        Dim FrmPrint As New mFrmRptPrint
+        Dim FrmPrint As mFrmRptPrint
         Dim intRtn As Integer
         Dim FrmSet As FrmMT1051_設定
 
@@ -1441,6 +1441,7 @@ Public Class mFrmMT1051
                 Case 17     '//設定
                     FrmSet = New FrmMT1051_設定
                     FrmSet.ShowDialog()
+                    FrmSet.Dispose()
                     FrmSet = Nothing
                     .CntFP.cntsubFP_Disp(1)
                 Case 1  '//終了
@@ -1457,7 +1458,9 @@ Public Class mFrmMT1051
                         Exit Sub
                     End If
                     gintPrintType = 1
+                    FrmPrint = New mFrmRptPrint
                     FrmPrint.ShowDialog()
+                    FrmPrint.Dispose()
                     FrmPrint = Nothing
 
 
@@ -1471,7 +1474,9 @@ Public Class mFrmMT1051
                     End If
 
                     gintPrintType = 2
+                    FrmPrint = New mFrmRptPrint
                     FrmPrint.ShowDialog()
+                    FrmPrint.Dispose()
                     FrmPrint = Nothing
 
                 Case 7
@@ -1491,7 +1496,9 @@ Public Class mFrmMT1051
                         intRtn = subPDFFile_Out()
                         If intRtn <> 0 Then Exit Sub
                         gintPrintType = 3
+                        FrmPrint = New mFrmRptPrint
                         FrmPrint.ShowDialog()
+                        FrmPrint.Dispose()
                         FrmPrint = Nothing
                     Else
                         With gobjCommDB

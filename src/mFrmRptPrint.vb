@@ -75,6 +75,7 @@ Public Class mFrmRptPrint
                         gfx.DrawImage(img, 0, 0, page.Width.Point, page.Height.Point)
                     End Using
                 End Using
+                info.Image.Dispose()
             Next
             pdf.Save(strFile)
         End Using
@@ -105,6 +106,7 @@ Public Class mFrmRptPrint
         While mintRow < gdtbMain.Rows.Count
             If intY + 36 > intBottom Then
                 e.HasMorePages = True
+                fntTitle.Dispose() : fnt.Dispose() : fmtRight.Dispose()
                 Return
             End If
             Dim dROW As DataRow = gdtbMain.Rows(mintRow)
@@ -124,5 +126,6 @@ Public Class mFrmRptPrint
             mintRow += 1
         End While
         e.HasMorePages = False
+        fntTitle.Dispose() : fnt.Dispose() : fmtRight.Dispose()
     End Sub
 End Class

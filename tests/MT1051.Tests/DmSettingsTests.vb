@@ -49,7 +49,9 @@ Public Class DmSettingsTests
     Public Sub ShiftF5_SavesThePrinter_CancelKeepsIt()
         FreshData()
         Dim strAfterCancel As String = Nothing
+        Dim frmFirst As Form = Nothing
         OnForm = Sub(frm)
+                     frmFirst = frm
                      Dim frmSet As FrmMT1051_設定 = frm
                      frmSet.cboプリンター.Text = "PDF"
                      frmSet.btnOK.PerformClick()
@@ -57,6 +59,7 @@ Public Class DmSettingsTests
         RunProgram(Sub(dlg)
                        dlg.CntFP.mbtnF(17).PerformClick()
                        Assert.Equal("PDF", gstrPrinterNm)
+                       Assert.True(frmFirst.IsDisposed)
                        OnForm = Sub(frm)
                                     Dim frmSet As FrmMT1051_設定 = frm
                                     frmSet.cboプリンター.Text = "Other"

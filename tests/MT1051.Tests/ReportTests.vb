@@ -43,7 +43,9 @@ Public Class ReportTests
     Public Sub F5_ShowsTheListPages()
         SixtyCustomers()
         Dim intPages As Integer
+        Dim frmReport As Form = Nothing
         OnForm = Sub(frm)
+                     frmReport = frm
                      Dim doc As PrintDocument = frm.Controls.OfType(Of PrintPreviewControl).Single().Document
                      Dim ctl As New PreviewPrintController
                      doc.PrintController = ctl
@@ -52,6 +54,8 @@ Public Class ReportTests
                  End Sub
         RunProgram(Sub(dlg) Press(dlg, 5))
         Assert.Equal(2, intPages)
+        '//The closed report form is disposed, not left to pile up
+        Assert.True(frmReport.IsDisposed)
     End Sub
 
     <Fact>
