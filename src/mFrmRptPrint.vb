@@ -104,11 +104,7 @@ Public Class mFrmRptPrint
         g.DrawLine(Pens.Black, 30, intY, e.PageBounds.Width - 30, intY)
         intY += 4
         While mintRow < gdtbMain.Rows.Count
-            If intY + 36 > intBottom Then
-                e.HasMorePages = True
-                fntTitle.Dispose() : fnt.Dispose() : fmtRight.Dispose()
-                Return
-            End If
+            If intY + 36 > intBottom Then Exit While
             Dim dROW As DataRow = gdtbMain.Rows(mintRow)
             '//店舗ごと (ページの先頭でも店舗を出す)
             If CInt(dROW("TENPO")) <> intTenpo Then
@@ -125,7 +121,7 @@ Public Class mFrmRptPrint
             intY += 18
             mintRow += 1
         End While
-        e.HasMorePages = False
+        e.HasMorePages = mintRow < gdtbMain.Rows.Count
         fntTitle.Dispose() : fnt.Dispose() : fmtRight.Dispose()
     End Sub
 End Class
