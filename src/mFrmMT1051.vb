@@ -69,10 +69,6 @@ Public Class mFrmMT1051
 
 #End Region
 #Region "定数定義"
-    ''' <summary>
-    ''' gFrmプリント範囲_Out switches on the literal key numbers 1, 5, 6, 7, 8, 9 and 17, which equal
-    ''' these constants, so the two must stay in step.
-    ''' </summary>
     Const C_F終了 = 1
     Const C_F中止 = 3
     Const C_F印刷 = 5
@@ -1438,18 +1434,18 @@ Public Class mFrmMT1051
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)
             Select Case e
-                Case 17     '//設定
+                Case C_F設定     '//設定
                     FrmSet = New FrmMT1051_設定
                     FrmSet.ShowDialog()
                     FrmSet.Dispose()
                     FrmSet = Nothing
                     .CntFP.cntsubFP_Disp(1)
-                Case 1  '//終了
+                Case C_F終了  '//終了
                     ' Keeps the operator chosen in the dialog so FormClosed writes it back.
                     glngIni担当者 = .glngIni担当者
                     ' Closing the dialog returns from ShowDialog in Shown, which closes this form.
                     .Close()
-                Case 5  '//印刷
+                Case C_F印刷  '//印刷
                     If Not fnc実行条件チェック() Then
                         Exit Sub
                     End If
@@ -1464,7 +1460,7 @@ Public Class mFrmMT1051
                     FrmPrint = Nothing
 
 
-                Case 6  '//即印刷
+                Case C_F即印刷  '//即印刷
                     If Not fnc実行条件チェック() Then
                         Exit Sub
                     End If
@@ -1479,7 +1475,7 @@ Public Class mFrmMT1051
                     FrmPrint.Dispose()
                     FrmPrint = Nothing
 
-                Case 7
+                Case C_FＰＤＦ
                     If Not fnc実行条件チェック() Then
                         Exit Sub
                     End If
@@ -1507,7 +1503,7 @@ Public Class mFrmMT1051
                         .CntFP.cntsubFP_Disp(5)
                     End If
 
-                Case 8  '//ＣＳＶ書出し
+                Case C_FＣＳＶ  '//ＣＳＶ書出し
                     If Not fnc実行条件チェック() Then
                         Exit Sub
                     End If
@@ -1518,7 +1514,7 @@ Public Class mFrmMT1051
                         .CntFP.mcntFPstrMsg = ""
                         .CntFP.cntsubFP_Disp(5)
                     End If
-                Case 9
+                Case C_FＤＭ
                     If Not fnc実行条件チェック() Then
                         Exit Sub
                     End If
