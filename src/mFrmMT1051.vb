@@ -80,9 +80,7 @@ Public Class mFrmMT1051
     Const C_F担当 = 13
     Const C_F設定 = 17
     ''' <summary>
-    ''' Indexes into gudt項目Data. The values 10, 11, 14, 15 and 17 of C_得意先, C_担当者, C_レポート, C_レジ and
-    ''' C_F設定 are also used elsewhere as plain field positions and message numbers. Renumbering them
-    ''' shifts those uses too.
+    ''' Indexes into gudt項目Data.
     ''' </summary>
     Const C_店舗 = 1
     Const C_年月 = 2
@@ -333,9 +331,9 @@ Public Class mFrmMT1051
             .CntHP.mcntHP_NAME(6) = Format(gintIni端末, "####0")
             .CntHP.mcntHP_NAME(7) = "担当者:"
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "####0")
-            ' A configured printer name overwrites header slot 11 (C_担当者).
+            ' A configured printer name overwrites header slot 11.
             If Len(mXml画面定義.Xmlプリンター.Trim) > 0 Then
-                .CntHP.mcntHP_NAME(C_担当者) = mXml画面定義.Xmlプリンター
+                .CntHP.mcntHP_NAME(11) = mXml画面定義.Xmlプリンター
             End If
             .CntHP.mcntHP_Disp()
             '//Ｆkey設定
@@ -677,14 +675,14 @@ Public Class mFrmMT1051
             .mstrHeaderNm7 = strData(7)
             .mstrHeaderNm8 = strData(8)
             .mstrHeaderNm9 = strData(9)
-            .mstrHeaderNm10 = strData(C_得意先)
-            .mstrHeaderNm11 = strData(C_担当者)
+            .mstrHeaderNm10 = strData(10)
+            .mstrHeaderNm11 = strData(11)
             .mstrHeaderNm12 = strData(12)
             .mstrHeaderNm13 = strData(13)
-            .mstrHeaderNm14 = strData(C_レポート)
-            .mstrHeaderNm15 = strData(C_レジ)
+            .mstrHeaderNm14 = strData(14)
+            .mstrHeaderNm15 = strData(15)
             .mstrHeaderNm16 = strData(16)
-            .mstrHeaderNm17 = strData(C_F設定)
+            .mstrHeaderNm17 = strData(17)
             .mstrHeaderNm18 = strData(18)
             .mstrHeaderNm19 = strData(19)
             .mstrHeaderNm20 = strData(20)
@@ -716,14 +714,14 @@ Public Class mFrmMT1051
             .mblnchkNm1Flag = strData(7)
             .mintchkNm1_X = strData(8)
             .mintchkNm1_Y = strData(9)
-            .mstrchkNm1 = strData(C_得意先)
-            .mblnchkNm2Flag = strData(C_担当者)
+            .mstrchkNm1 = strData(10)
+            .mblnchkNm2Flag = strData(11)
             .mintchkNm2_X = strData(12)
             .mintchkNm2_Y = strData(13)
-            .mstrchkNm2 = strData(C_レポート)
-            .mblnchkNm3Flag = strData(C_レジ)
+            .mstrchkNm2 = strData(14)
+            .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
-            .mintchkNm3_Y = strData(C_F設定)
+            .mintchkNm3_Y = strData(17)
             .mstrchkNm3 = strData(18)
             .mblnchkNm4Flag = strData(19)
             .mintchkNm4_X = strData(20)
@@ -751,14 +749,14 @@ Public Class mFrmMT1051
             .mblnchkNm1Flag = strData(7)
             .mintchkNm1_X = strData(8)
             .mintchkNm1_Y = strData(9)
-            .mstrchkNm1 = strData(C_得意先)
-            .mblnchkNm2Flag = strData(C_担当者)
+            .mstrchkNm1 = strData(10)
+            .mblnchkNm2Flag = strData(11)
             .mintchkNm2_X = strData(12)
             .mintchkNm2_Y = strData(13)
-            .mstrchkNm2 = strData(C_レポート)
-            .mblnchkNm3Flag = strData(C_レジ)
+            .mstrchkNm2 = strData(14)
+            .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
-            .mintchkNm3_Y = strData(C_F設定)
+            .mintchkNm3_Y = strData(17)
             .mstrchkNm3 = strData(18)
             .mblnchkNm4Flag = strData(19)
             .mintchkNm4_X = strData(20)
@@ -791,14 +789,14 @@ Public Class mFrmMT1051
             .mintTabStop = strData(7)
             .mintHome = strData(8)
             .mintOrder = strData(9)
-            .mintNoteFlag = strData(C_得意先)
-            .mstrNoteContents = strData(C_担当者)
+            .mintNoteFlag = strData(10)
+            .mstrNoteContents = strData(11)
             .mintToTxtFlag = strData(12)
             .mlngInitFrom = strData(13)
-            .mlngInitTo = strData(C_レポート)
-            .mintNnsMaxByte = strData(C_レジ)
+            .mlngInitTo = strData(14)
+            .mintNnsMaxByte = strData(15)
             .mintCopyFlag = strData(16)
-            .mstrMemo1 = strData(C_F設定)
+            .mstrMemo1 = strData(17)
             .mstrMemo2 = strData(18)
         End With
 
@@ -1542,7 +1540,7 @@ Public Class mFrmMT1051
         With gFrmプリント範囲
             If .mblnERR_On Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_F設定, C_F設定) Then
+                    If .FncGET_MSG(17, 17) Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
@@ -1553,7 +1551,7 @@ Public Class mFrmMT1051
 
             If .chk1_1.Checked = False And .chk1_2.Checked = False Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_F設定, C_F設定) Then
+                    If .FncGET_MSG(17, 17) Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
@@ -1734,11 +1732,11 @@ Public Class mFrmMT1051
                 If gudt項目Data(C_商品).mintFlag = 1 Then
                     If CLng(gFrmプリント範囲.txt商品From.Text) = 0000000000000 And CLng(gFrmプリント範囲.txt商品To.Text) >= 9999999999999 Then
                     Else
-                        ' The 商品 range is stored in slot 10, written as C_得意先. The 得意先 range
-                        ' further down uses slot 12 and the 担当者 range uses slot 11.
-                        .gPara基本(C_得意先).blnWhereFlag = True
-                        .gPara基本(C_得意先).lngFrom = gFrmプリント範囲.txt商品From.Text
-                        .gPara基本(C_得意先).lngTo = gFrmプリント範囲.txt商品To.Text
+                        ' The 商品 range is stored in slot 10. The 得意先 range further down uses
+                        ' slot 12 and the 担当者 range uses slot 11.
+                        .gPara基本(10).blnWhereFlag = True
+                        .gPara基本(10).lngFrom = gFrmプリント範囲.txt商品From.Text
+                        .gPara基本(10).lngTo = gFrmプリント範囲.txt商品To.Text
 
                     End If
                 End If
@@ -1747,9 +1745,9 @@ Public Class mFrmMT1051
             If gudt項目Data(C_担当者).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txt担当者From.Text) = 0000000000000 And CLng(gFrmプリント範囲.txt担当者To.Text) >= 9999999999999 Then
                 Else
-                    .gPara基本(C_担当者).blnWhereFlag = True
-                    .gPara基本(C_担当者).lngFrom = gFrmプリント範囲.txt担当者From.Text
-                    .gPara基本(C_担当者).lngTo = gFrmプリント範囲.txt担当者To.Text
+                    .gPara基本(11).blnWhereFlag = True
+                    .gPara基本(11).lngFrom = gFrmプリント範囲.txt担当者From.Text
+                    .gPara基本(11).lngTo = gFrmプリント範囲.txt担当者To.Text
 
                 End If
             End If
@@ -1937,7 +1935,7 @@ Public Class mFrmMT1051
             End If
             If mdecRec_Cnt = 0 Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_レジ, C_レジ) Then 'プリント範囲に対象データありません。
+                    If .FncGET_MSG(15, 15) Then 'プリント範囲に対象データありません。
                         MsgBox(.mstrMsg_1)
                     End If
 
@@ -2109,7 +2107,7 @@ Public Class mFrmMT1051
                     ' mdecRec_Cnt counts aggregated rows before the range filter. It can stay
                     ' above zero while gdtbMain ends up empty, and in that case output still goes
                     ' ahead with no rows.
-                    If .FncGET_MSG(C_レジ, C_レジ) Then 'プリント範囲に対象データありません。
+                    If .FncGET_MSG(15, 15) Then 'プリント範囲に対象データありません。
                         MsgBox(.mstrMsg_1)
                     End If
 
