@@ -126,7 +126,6 @@ Public Class mFrmMT1051
     '''</summary>
     '''<remarks></remarks>
     Private Sub mFrmMT1051_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        Dim strMsg As String
         '//共通クラス Update
         gobjCommDB.Xml初期設定.Xml担当者 = Format(glngIni担当者, "00000")
         gobjCommDB.Xml初期設定.Xml担当Level = Format(gintIni担当Level, "0")
@@ -166,10 +165,7 @@ Public Class mFrmMT1051
     '''</summary>
     '''<remarks></remarks>
     Private Sub mFrmMT1051_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strMsg As String
         Dim intRtn As Integer
-        Dim strPath As String
-        Dim strFileName As String
 
         '//パス取得
         gstrAPL_PATH = Application.StartupPath
@@ -296,7 +292,6 @@ Public Class mFrmMT1051
 
     Private Sub FrmMT1051_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Dim intCnt As Integer
-        Dim FrmSet As FrmMT1051_設定
 
         With gFrmプリント範囲
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
@@ -839,7 +834,6 @@ Public Class mFrmMT1051
     ''' gstrIniCSV_WRITE_PATHLast, which FormClosed saves.
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
-        Dim strFileName As String
         Dim intRtn As Integer
 
         With gobjCommDB
@@ -861,7 +855,6 @@ Public Class mFrmMT1051
         gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         gobjCommDB.pfcCSV_Write_Main()
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intRtn = gobjCommDB.mintCSV_Write_Status
 
         Select Case intRtn
@@ -957,16 +950,8 @@ Public Class mFrmMT1051
     ''' progress bar goes from 1 up to the row count.
     ''' </summary>
     Private Function fncCSV_Write_Item() As Boolean
-        Dim intMcnt As Integer
         Dim strMsg As String
         Dim intRtn As Integer
-        Dim alist(0) As Object
-        Dim alistRtn(0) As Object
-        Dim alistWhere(0) As Object
-        Dim arrObjList(0) As Object
-
-        '//Item Max
-        intMcnt = gdtbMain.Columns.Count
 
         gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count
         gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intRtn
@@ -1617,7 +1602,6 @@ Public Class mFrmMT1051
     ''' range is narrower than the full span.
     ''' </summary>
     Private Sub sub集計明細_共通項目作成()
-        Dim intCnt As Integer
         With gFrm集計明細
             '//パラメータのクリア
             Call .subPara_new()
@@ -1788,8 +1772,6 @@ Public Class mFrmMT1051
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
-        Dim strFileName As String
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intRtn = gobjCommDB.mintCSV_Write_Status
         Select Case intRtn
             Case 0      '//PDFファイル保存
@@ -1836,10 +1818,7 @@ Public Class mFrmMT1051
         Dim dtSub As DataTable
         Dim dROW As DataRow
         Dim dataView1 As DataView
-        Dim dataView2 As DataView
-        Dim dataView3 As DataView
         Dim drv As DataRowView
-        Dim strOrder As String
 
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = 4
@@ -1892,8 +1871,6 @@ Public Class mFrmMT1051
             Dim strSort As String
 
             strSort = " URI DESC "
-
-            dataView2 = gdtbDm.DefaultView
 
 
             'コピー先のデータテーブルを作成する
@@ -1967,7 +1944,6 @@ Public Class mFrmMT1051
         Dim dtSub As DataTable
         Dim dROW As DataRow
         Dim dataView1 As DataView
-        Dim dataView2 As DataView
         Dim dataView3 As DataView
         Dim drv As DataRowView
         Dim strOrder As String
@@ -2056,8 +2032,6 @@ Public Class mFrmMT1051
             gdtbMain = dtMain
 
             intRWcnt = 0
-
-            dataView2 = gdtbMain.DefaultView
 
 
             'コピー先のデータテーブルを作成する
