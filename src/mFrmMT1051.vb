@@ -285,7 +285,7 @@ Public Class mFrmMT1051
     ''' </summary>
     Private Sub gFrmプリント範囲_ShownGo()
         If gintIni処理店舗 <> 99999 Then
-            gFrmプリント範囲.gudt項目Data(1).mintToTxtFlag = 0
+            gFrmプリント範囲.gudt項目Data(C_店舗).mintToTxtFlag = 0
             gFrmプリント範囲.txt年月From.SelectAll()
         End If
     End Sub
@@ -404,10 +404,10 @@ Public Class mFrmMT1051
             .subFkey_Function()
             ' Default selections before the dialog opens: the first two boxes of check group 1,
             ' the first option of radio group 1 (数量) and the first option of radio group 3 (分類).
-            .gudtチェックボックス項目Data(1).mblnchkNm1_Chk = True
-            .gudtチェックボックス項目Data(1).mblnchkNm2_Chk = True
-            .gudtラジオボックス項目Data(1).mblnchkNm1_Chk = True
-            .gudtラジオボックス項目Data(3).mblnchkNm1_Chk = True
+            .gudtチェックボックス項目Data(C_チェック1).mblnchkNm1_Chk = True
+            .gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = True
+            .gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm1_Chk = True
+            .gudtラジオボックス項目Data(C_ラジオ3).mblnchkNm1_Chk = True
             Call subCommand_処理()
             ' Blocks until the dialog closes. All the work runs in its event handlers.
             .ShowDialog()
@@ -417,35 +417,33 @@ Public Class mFrmMT1051
     End Sub
     Private Sub subCommand_処理()
         With gFrmプリント範囲
-            Dim Index As Integer
-            Index = 2
-            If .gudtラジオボックス項目Data(Index).mintFlag = 1 Then
+            If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = 1 Then
                 ' For strings, = Nothing is also True for "", so an empty first argument takes
                 ' this branch.
                 If gudtCommandData(1).mstrConnand = Nothing Then
-                    .gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
+                    .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                 ElseIf Not IsNumeric(gudtCommandData(1).mstrConnand) Then
-                    .gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
+                    .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                 ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
-                    .gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
+                    .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                 Else
                     ' Arguments 1 to 5 pick the matching option of radio group 2. A missing,
                     ' non-numeric, zero or out-of-range argument picks option 6.
                     Select Case CInt(gudtCommandData(1).mstrConnand)
                         Case 1
-                            .gudtラジオボックス項目Data(Index).mblnchkNm1_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True
                         Case 2
-                            .gudtラジオボックス項目Data(Index).mblnchkNm2_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm2_Chk = True
                         Case 3
-                            .gudtラジオボックス項目Data(Index).mblnchkNm3_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm3_Chk = True
                         Case 4
-                            .gudtラジオボックス項目Data(Index).mblnchkNm4_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm4_Chk = True
                         Case 5
-                            .gudtラジオボックス項目Data(Index).mblnchkNm5_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm5_Chk = True
                         Case 6
-                            .gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                         Case Else
-                            .gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
+                            .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                     End Select
                 End If
             End If
