@@ -75,7 +75,7 @@ Public Module ModMT1051_Main
     End Structure
     '//コマンドライン引数
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
     '//集計1行分
     Public Structure udtItemData

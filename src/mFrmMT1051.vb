@@ -420,16 +420,16 @@ Public Class mFrmMT1051
             If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = 1 Then
                 ' For strings, = Nothing is also True for "", so an empty first argument takes
                 ' this branch.
-                If gudtCommandData(1).mstrConnand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
-                ElseIf Not IsNumeric(gudtCommandData(1).mstrConnand) Then
+                ElseIf Not IsNumeric(gudtCommandData(1).mstrCommand) Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
-                ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm6_Chk = True
                 Else
                     ' Arguments 1 to 5 pick the matching option of radio group 2. A missing,
                     ' non-numeric, zero or out-of-range argument picks option 6.
-                    Select Case CInt(gudtCommandData(1).mstrConnand)
+                    Select Case CInt(gudtCommandData(1).mstrCommand)
                         Case 1
                             .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm1_Chk = True
                         Case 2
@@ -457,19 +457,19 @@ Public Class mFrmMT1051
     ''' is handled as a read failure: message 90 is shown and the program ends.
     ''' </summary>
     Private Sub subXml_画面定義_Read()
-        Dim strSJIS As StreamReader
+        Dim srSJIS_Read As StreamReader
 
 
         mstrXml画面定義_File = gstrAPL_PATH & mstr画面定義_File
 
         If File.Exists(mstrXml画面定義_File) Then
 
-            strSJIS = New StreamReader(mstrXml画面定義_File, Shift_JIS)
+            srSJIS_Read = New StreamReader(mstrXml画面定義_File, Shift_JIS)
             Try
                 ' A missing element deserializes as Nothing, and Split then gives a single empty
                 ' field. Reading strData(1) afterwards throws and lands in the Catch.
-                mXml画面定義 = serializer.Deserialize(strSJIS)
-                strSJIS.Close()
+                mXml画面定義 = serializer.Deserialize(srSJIS_Read)
+                srSJIS_Read.Close()
                 '//XML定義データデータセット
                 subXml_to_項目Data()
             Catch ex As Exception
@@ -478,7 +478,7 @@ Public Class mFrmMT1051
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
-                strSJIS.Close()
+                srSJIS_Read.Close()
                 '//例外が発生した時の処理
                 ' End stops the process at once, as Load's other failures do: a Close here would
                 ' run FormClosed, which releases the objects that Load and Shown still use.
@@ -644,15 +644,15 @@ Public Class mFrmMT1051
         For intI = 0 To strData.GetUpperBound(0)
             Select Case intI
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next
 
