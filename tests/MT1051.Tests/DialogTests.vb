@@ -1,4 +1,4 @@
-''' <summary>Issue 3: the print-range dialog with the launcher's handlers.</summary>
+''' <summary>The print-range dialog with the launcher's handlers.</summary>
 Public Class DialogTests
     <Fact>
     Public Sub Radios_SetFlagsCaptionAndScope()

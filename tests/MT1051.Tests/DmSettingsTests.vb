@@ -1,4 +1,4 @@
-''' <summary>Issue 6: direct mail (F9) and the printer setting (Shift+F5).</summary>
+''' <summary>Direct mail (F9) and the printer setting (Shift+F5).</summary>
 Public Class DmSettingsTests
     Private Shared Function PrintDm(ByVal strDMType As String, ByRef arrKyaku() As Long) As String
         ListTests.ShopData()

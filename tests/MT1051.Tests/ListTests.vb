@@ -1,4 +1,4 @@
-''' <summary>Issue 4: the aggregation form and the F8 CSV list through the launcher's pipeline.</summary>
+''' <summary>The aggregation form and the F8 CSV list through the launcher's pipeline.</summary>
 Public Class ListTests
     ''' <summary>Two stores, four customers, sales in and out of the date range.</summary>
     Public Shared Sub ShopData()

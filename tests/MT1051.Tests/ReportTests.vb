@@ -1,7 +1,7 @@
 Imports System.Drawing.Printing
 Imports PdfSharp.Pdf.IO
 
-''' <summary>Issue 5: the list on screen (F5), printed (F6) and as a PDF file (F7).</summary>
+''' <summary>The list on screen (F5), printed (F6) and as a PDF file (F7).</summary>
 Public Class ReportTests
     '//60 customers of store 1: two pages
     Private Shared Sub SixtyCustomers()

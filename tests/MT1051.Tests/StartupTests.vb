@@ -1,4 +1,4 @@
-''' <summary>Issue 2: start-up through mFrmMT1051's Load and Shown, and Load's error paths.</summary>
+''' <summary>Start-up through mFrmMT1051's Load and Shown, and Load's error paths.</summary>
 Public Class StartupTests
     <Fact>
     Public Sub Start_OpensDialogWithSettingsAndDatabaseDate_ThenReadsTheWrittenDefinition()
